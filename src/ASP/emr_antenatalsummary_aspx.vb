@@ -288,11 +288,10 @@ Namespace ASP
             ' Culture is set before any control is created, so culture-sensitive formatting during
             ' building and rendering uses it.
             InitializeCulture()
-            Dim topbarControl As HtmlGenericControl = __BuildControltopbar()
             ' The four controls added below become Controls(0) to Controls(3) of the page, which
             ' the render method uses.
             Dim parser As IParserAccessor = __ctrl
-            parser.AddParsedSubObject(topbarControl)
+            parser.AddParsedSubObject(__BuildControltopbar())
             parser.AddParsedSubObject(__BuildControldivPeriod())
             parser.AddParsedSubObject(__BuildControldivAllergy())
             parser.AddParsedSubObject(__BuildControlhdnDocSelEnable())
